@@ -29,6 +29,11 @@ Partial Public Class BigDecimal
   ''' </summary>
   Private Shared re As New Regex("(?<Sign>\+|\-)?(?<INTEGER>[0-9]+)(?<DP>\.(?<FLOAT>[0-9]*))?",
                              RegexOptions.Compiled)
+  ''' <summary>
+  ''' Makes zero: Mantissa 0 with no decimal places.
+  ''' </summary>
+  Public Sub New()
+  End Sub
   Private Sub New(N As BigInteger, Optional DP As UInteger = 0)
     Mantissa = N
     DecimalPlaces = DP
@@ -463,11 +468,11 @@ Partial Public Class BigDecimal
     Do
       While ((X < y) And (cnt < Interal_Limit))
         cnt += BigDecimal.One
-        X *= prevRem
+        X = OP_Mul(X, prevRem)
       End While
       ' remain is below y, so remain * 10 / y is a single digit from 0 to 9. For 7 / 2 this gives
       ' 10 / 2 = 5 with remainder 0, making "3.5".
-      X = remain * prevRem
+      X = OP_Mul(remain, prevRem)
       bDec = DivRem(X, y, remain)
       cnt += BigDecimal.One
       strBuilder.Append(bDec.ToString)

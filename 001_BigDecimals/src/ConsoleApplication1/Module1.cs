@@ -191,20 +191,20 @@ namespace ConsoleApplication1
         public override string ToString()
         {
             int Dot;
-            var NStr = mN.ToString();
+            var NStr = BigInteger.Abs(mN).ToString();
             // Dot is the number of digit characters that fall before the decimal point.
             Dot = NStr.Length - mDP;
             if (mDP != 0)
             {
-                // When every digit sits after the point, zeros are prepended. For example, mN 5
-                // with mDP 1 gives Dot 0, so the result is "0" + ".5" = "0.5".
-                return (Dot <= 0 ? new string('0', Math.Abs(Dot + 1)) : "") + NStr.Insert(NStr.Length - mDP, ".");
+                // The sign goes first. When every digit sits after the point, "0." and -Dot zeros
+                // are prepended. For example, mN 1 with mDP 2 gives Dot -1, so "0.01".
+                return (mN.Sign < 0 ? "-" : "") + (Dot <= 0 ? "0." + new string('0', -Dot) + NStr : NStr.Insert(Dot, "."));
             }
             else
             {
                 // With no decimal places, the whole number prints as it is, with no trailing
                 // point.
-                return NStr;
+                return mN.ToString();
             }
         }
 

@@ -9,6 +9,7 @@ Namespace BigDecimals.Math
         ''' <summary>
         ''' Returns a <see cref="BigDecimal"/> with a sign of 0 or 1. Throws a <see cref="NullReferenceException"/> if the value is Nothing.
         ''' </summary>
+        <System.Runtime.CompilerServices.Extension()>
         Public Function Abs(ByVal BDec As BigDecimal) As BigDecimal
             If NullChecks.IsntNull(BDec) Then
                 If IsNegative(BDec) Then
@@ -26,6 +27,7 @@ Namespace BigDecimals.Math
         ''' <summary>
         ''' Checks if the value of the <see cref="BigDecimal"/> is less than 0.
         ''' </summary>
+        <System.Runtime.CompilerServices.Extension()>
         Public Function IsNegative(ByVal BDec As BigDecimal) As Boolean
             If NullChecks.IsntNull(BDec) Then
                 Return BDec.Mantissa.Sign = -1
