@@ -447,12 +447,12 @@ Public Class Number
         If matches.Count = 0 Then Throw New NumberException
 
         ' Get all the character positions
-        Dim pos As Integer = s.IndexOf(".")
+        Dim pos As Integer = matches(0).Value.IndexOf(".")
 
         If pos >= 0 Then
-            ' Every character after the point counts, so "12.50" gives mD 1250 with mR 2, and
-            ' "5." gives 5 with mR 0.
-            mR = s.Length - pos - 1
+            ' Every matched character after the point counts, so "12.50" gives mD 1250 with mR 2,
+            ' and "5." gives 5 with mR 0; a trailing line break is not counted.
+            mR = matches(0).Value.Length - pos - 1
             If matches(0).Groups("IP").Success Then
                 mD = BigInteger.Parse((matches(0).Groups("IP").Value) & (matches(0).Groups("FP").Value))
             Else
@@ -486,7 +486,7 @@ Public Class Number
         mR = 0
     End Sub
     ' Regex for preformatting the inputted numbers
-    Protected Friend Shared numRegEx As New Regex("^((?<IP>\-?\d+)|(?<IP>-?\d+)\.(?<FP>\d+)?|(?<FP>\-?\.\d+))$", RegexOptions.Multiline)
+    Protected Friend Shared numRegEx As New Regex("^((?<IP>\-?\d+)|(?<IP>-?\d+)\.(?<FP>\d+)?|(?<FP>\-?\.\d+))$")
 
 #End Region
 

@@ -16,12 +16,14 @@ Public Class NumberTests
         Assert.Equal("100", N("100").ToString)
         Assert.Equal("5", N("5.").ToString)
         Assert.Equal("0", N("0.0").ToString)
+        Assert.Equal("1.5", N("1.5" & vbLf).ToString)
         Dim parsed As Number = Nothing
         Assert.True(Number.TryParse("-3.25", parsed))
         Assert.Equal("-3.25", parsed.ToString)
         Assert.False(Number.TryParse("1.2.3", parsed))
         Assert.Null(parsed)
         Assert.Throws(Of NumberException)(Function() N("abc"))
+        Assert.Throws(Of NumberException)(Function() N("a.b" & vbLf & "2.5"))
         Assert.Equal({"0", "1", "-1", "2"}, {Number.Zero, Number.One, Number.MinusOne, Number.Two}.Select(Function(x) x.ToString))
     End Sub
 
