@@ -44,8 +44,7 @@ Partial Public Class BigDecimal
   Public Sub New(s As String)
     If IsntNull(s) Then
       Dim S_To_Dec As BigDecimal = Nothing
-      Dim Not_Is_Succeed = Not BigDecimal.TryParse(s, S_To_Dec)
-      If Not_Is_Succeed Then
+      If Not BigDecimal.TryParse(s, S_To_Dec) Then
         Throw New ArgumentException
       End If
       Mantissa = S_To_Dec.Mantissa
@@ -87,7 +86,6 @@ Partial Public Class BigDecimal
         Else
           strBuilder.Insert(DP, ".")
         End If
-      Else
       End If
     Else
       If DecimalPlaces > 0 Then
@@ -103,7 +101,6 @@ Partial Public Class BigDecimal
         While strBuilder(0) = "0"
           strBuilder.Remove(0, 1)
         End While
-      Else
       End If
     End If
 
@@ -185,9 +182,7 @@ Partial Public Class BigDecimal
     ' independent.
     Dim memberwiseCloneMethod As MethodInfo = GetType(Object).GetMethod("MemberwiseClone", BindingFlags.Instance Or BindingFlags.NonPublic)
 
-    Dim tmpObj As T = DirectCast(memberwiseCloneMethod.Invoke(obj, Nothing), T)
-
-    Return tmpObj
+    Return DirectCast(memberwiseCloneMethod.Invoke(obj, Nothing), T)
   End Function
 
   ''' <summary>
@@ -196,8 +191,7 @@ Partial Public Class BigDecimal
   ''' </summary>
   Public Function Compare(X As BigDecimal, Y As BigDecimal) As Integer Implements System.Collections.Generic.IComparer(Of BigDecimal).Compare
     If (IsntNull(X) AndAlso IsntNull(Y)) Then
-      Dim selfSign As Integer = X.Sign
-      Select Case selfSign.CompareTo(Y.Sign)
+      Select Case X.Sign.CompareTo(Y.Sign)
         Case -1
           Return -1
         Case 1
@@ -318,8 +312,7 @@ Partial Public Class BigDecimal
         Case 0
           Return OP_Sub(X, Y)
         Case Is < 0
-          Dim newX = X.AlignTo(Y)
-          Return OP_Sub(newX, Y)
+          Return OP_Sub(X.AlignTo(Y), Y)
         Case Else
 
           Return OP_Sub(X, Y.AlignTo(X))
@@ -345,8 +338,7 @@ Partial Public Class BigDecimal
         Case 0
           Return OP_Mul(X, Y)
         Case Is < 0
-          Dim newX = X.AlignTo(Y)
-          Return OP_Mul(newX, Y)
+          Return OP_Mul(X.AlignTo(Y), Y)
         Case Else
 
           Return OP_Mul(X, Y.AlignTo(X))
@@ -446,11 +438,10 @@ Partial Public Class BigDecimal
 
     Dim strBuilder As New StringBuilder(1024)
 
-    Dim remain, cnt, bDec, prevRem As BigDecimal
+    Dim remain, cnt, bDec As BigDecimal
     remain = Zero
     cnt = Zero
     bDec = Zero
-    prevRem = Ten
 
     If (isNegative) Then
       strBuilder.Append("-")
@@ -468,11 +459,11 @@ Partial Public Class BigDecimal
     Do
       While ((X < y) And (cnt < Interal_Limit))
         cnt += BigDecimal.One
-        X = OP_Mul(X, prevRem)
+        X = OP_Mul(X, Ten)
       End While
       ' remain is below y, so remain * 10 / y is a single digit from 0 to 9. For 7 / 2 this gives
       ' 10 / 2 = 5 with remainder 0, making "3.5".
-      X = OP_Mul(remain, prevRem)
+      X = OP_Mul(remain, Ten)
       bDec = DivRem(X, y, remain)
       cnt += BigDecimal.One
       strBuilder.Append(bDec.ToString)
@@ -486,8 +477,8 @@ Public Module NullChecks
   ''' <summary>
   ''' Uses Is, not the overloaded =, so Nothing never reaches operators that throw.
   ''' </summary>
-  Public Function IsntNull(Soure As Object) As Boolean
-    Return Not (Soure Is Nothing)
+  Public Function IsntNull(Source As Object) As Boolean
+    Return Not (Source Is Nothing)
   End Function
 
   ' 判断 指定的 对象不为 Null

@@ -13,7 +13,7 @@ Public Module Op_Exts
       Dim tmp As New BigDecimal
       ' ToBDec must have at least as many places as BDec, because the difference is unsigned. 1.5
       ' aligned to 0.25 becomes 150 with 2 places.
-      tmp.Mantissa = numerics.BigInteger.Parse(BDec.Mantissa.ToString & New String("0"c, CInt(ToBDec.DecimalPlaces - BDec.DecimalPlaces)))
+      tmp.Mantissa = Numerics.BigInteger.Parse(BDec.Mantissa.ToString & New String("0"c, CInt(ToBDec.DecimalPlaces - BDec.DecimalPlaces)))
       tmp.DecimalPlaces = ToBDec.DecimalPlaces
       Return tmp
     Else
