@@ -9,18 +9,18 @@ namespace ConsoleApplication1
         [STAThread]
         public static void Main()
         {
-            BigDecimal bigint1 = BigDecimal.One();
-            BigDecimal bigint2 = bigint1 + bigint1 + bigint1;
-            // Subtracting MinusOne adds one, so bigint3 is 3 + 1 + 1 = 5.
-            BigDecimal bigint3 = bigint2 + bigint1 - (BigDecimal.MinusOne());
-            BigDecimal bigint4 = BigDecimal.PointOne();
-            BigDecimal subtracted = bigint4 - bigint3;
+            BigDecimal one = BigDecimal.One();
+            BigDecimal three = one + one + one;
+            // Subtracting MinusOne adds one, so five is 3 + 1 + 1 = 5.
+            BigDecimal five = three + one - (BigDecimal.MinusOne());
+            BigDecimal pointOne = BigDecimal.PointOne();
+            BigDecimal subtracted = pointOne - five;
             Console.WriteLine(subtracted);
 
             // Operands are given in both orders to exercise both rescaling branches of the
             // multiply operator.
-            BigDecimal Multiplied1 = bigint3 * bigint4;
-            BigDecimal Multiplied2 = bigint4 * bigint3;
+            BigDecimal Multiplied1 = five * pointOne;
+            BigDecimal Multiplied2 = pointOne * five;
         }
     }
 
@@ -85,8 +85,7 @@ namespace ConsoleApplication1
                 mbigdecimal.mN = BigInteger.Parse(X.mN.ToString() + new string('0', Y.mDP - X.mDP));
                 mbigdecimal.mDP = Y.mDP;
         
-                var mynewX = mbigdecimal;
-                return OP_Add(mynewX, Y);
+                return OP_Add(mbigdecimal, Y);
             }
             else
             {
@@ -95,8 +94,7 @@ namespace ConsoleApplication1
                 mbigdecimal.mN = BigInteger.Parse(Y.mN.ToString() + new string('0', X.mDP - Y.mDP));
                 mbigdecimal.mDP = Y.mDP;
         
-                var mynewY = mbigdecimal;
-                return OP_Add(X, mynewY);
+                return OP_Add(X, mbigdecimal);
             }
         }
 
@@ -130,8 +128,7 @@ namespace ConsoleApplication1
                 mbigdecimal.mN = BigInteger.Parse(X.mN.ToString() + new string('0', Y.mDP - X.mDP));
                 mbigdecimal.mDP = Y.mDP;
         
-                var mynewX = mbigdecimal;
-                return OP_Mul(mynewX, Y);
+                return OP_Mul(mbigdecimal, Y);
             }
             else
             {
@@ -140,8 +137,7 @@ namespace ConsoleApplication1
                 mbigdecimal.mN = BigInteger.Parse(Y.mN.ToString() + new string('0', X.mDP - Y.mDP));
                 mbigdecimal.mDP = X.mDP;
         
-                var mynewY = mbigdecimal;
-                return OP_Mul(X, mynewY);
+                return OP_Mul(X, mbigdecimal);
             }
         }
 
@@ -173,8 +169,7 @@ namespace ConsoleApplication1
                 mbigdecimal.mN = BigInteger.Parse(X.mN.ToString() + new string('0', Y.mDP - X.mDP));
                 mbigdecimal.mDP = Y.mDP;
         
-                var mynewX = mbigdecimal;
-                return OP_Sub(mynewX, Y);
+                return OP_Sub(mbigdecimal, Y);
             }
             else
             {
@@ -183,8 +178,7 @@ namespace ConsoleApplication1
                 mbigdecimal.mN = BigInteger.Parse(Y.mN.ToString() + new string('0', X.mDP - Y.mDP));
                 mbigdecimal.mDP = Y.mDP;
         
-                var mynewY = mbigdecimal;
-                return OP_Sub(X, mynewY);
+                return OP_Sub(X, mbigdecimal);
             }
         }
 
