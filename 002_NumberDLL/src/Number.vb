@@ -144,13 +144,11 @@ Public Class Number
         If N <= Number.Zero Then Return Number.One
         Dim One As Number = Number.One
         Dim OverRollTotal As Number = X
-        Dim CurrentTotal As Number
         ' Each pass multiplies once more, so N = 3 returns X * X * X. Subtraction builds a new
         ' Number, so the caller's N is left unchanged.
         While N > One
 
-            CurrentTotal = OverRollTotal * X
-            OverRollTotal = CurrentTotal
+            OverRollTotal *= X
 
             N -= One
         End While
@@ -636,7 +634,7 @@ Public Class Number
             Select Case (A.mR - B.mR)
                 ' The padded text has no point, so it parses with scale 0, and the scale is
                 ' then set to B's.
-                Case Is < 0 : Dim N As Number : Dim strN As New Text.StringBuilder : strN.Append(A.mD.ToString.TrimStart("0"c).ToString) : strN.Append("0"c, -(A.mR - B.mR)) : N = New Number(strN.ToString) : N.mR = B.mR : Return Multiply(N, B)
+                Case Is < 0 : Dim N As Number : Dim strN As New Text.StringBuilder : strN.Append(A.mD.ToString.TrimStart("0"c)) : strN.Append("0"c, -(A.mR - B.mR)) : N = New Number(strN.ToString) : N.mR = B.mR : Return Multiply(N, B)
                 Case 0 : Return Multiply(A, B)
                 Case Else : Dim N As New Number((B.mD.ToString & New String("0", (A.mR - B.mR)))) : N.mR = A.mR : Return Multiply(A, N)
             End Select
